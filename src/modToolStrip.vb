@@ -32,16 +32,16 @@ Module modToolStrip
 
         If modSub.CheckIPAddress(FrmMain.MaskedTxtIp.Text) = False Then
             intMsg = 128
-        ElseIf modEthernet.ConnectTarget() = False Then
-            modEthernet.DisconnectTarget()
+        ElseIf modEthernet_Cyvavio.ConnectTarget_Cyvavio() = False Then
+            modEthernet_Cyvavio.DisconnectTarget_Cyvavio()
             intMsg = 140
         ElseIf modSub.CheckTarget() = False Then
-            modEthernet.DisconnectTarget()
+            modEthernet_Cyvavio.DisconnectTarget_Cyvavio()
             intMsg = 140
         Else
 
             cmdRet = modCommand.CmdTestReadMainCpuVersion(pDataDetail)
-            modEthernet.DisconnectTarget()
+            modEthernet_Cyvavio.DisconnectTarget_Cyvavio()
 
             Select Case cmdRet
                 Case modDefine.E_CMD_RET.E_NAK
