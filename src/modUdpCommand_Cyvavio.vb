@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
-
 Class UDPState
     Public u As UdpClient
     Public e As IPEndPoint

@@ -1,9 +1,5 @@
 ' Stand-in for the RMU-01 device, not its firmware: it listens on TCP port 51001 of 127.0.0.1 and answers the
 ' updater's frames (0x05, seq, 0x00, rw, command, length, data, 0xAA, 0xAA) with ACK 0x41 or NAK 0x4E in byte 3.
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
 
 Public Class Device
     Public BootMode As Boolean

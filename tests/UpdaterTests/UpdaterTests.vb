@@ -1,10 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports System.Windows.Forms
-Imports DeviceStub
-Imports RMU_01_Updater_for_User
-Imports Xunit
-
 Public Class UpdaterTests
     Implements IDisposable
 
