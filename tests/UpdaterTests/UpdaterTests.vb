@@ -51,6 +51,20 @@ Public Class UpdaterTests
                      End Sub)
     End Sub
 
+    ' A process of the program's name already runs: the window closes as it loads
+    <Fact>
+    Public Sub StartClosesWhenAnotherCopyRuns()
+        Dim copy = Path.Combine(Path.GetTempPath(), Process.GetCurrentProcess().ProcessName)
+        File.Copy("/bin/sleep", copy, True)
+        Using other = Process.Start(copy, "30")
+            Try
+                Run(Nothing, Sub(f) Assert.True(f.IsDisposed))
+            Finally
+                other.Kill()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub GuiVersionShowsTheUpdaterName()
         Assert.Equal({"RMU-01 Version 1.25 Updater"}, Run(Nothing, Sub(f) f.GUIVersionToolStripMenuItem.PerformClick()))
