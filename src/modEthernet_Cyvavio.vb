@@ -9,6 +9,7 @@ Module modEthernet_Cyvavio
 
     Private intSrcPort_Cyvavio As Integer = 51010
     Private Const GET_RCV_SIZE_CYVAVIO As Integer = 7
+    Private Const RCV_TIMEOUT_SEC_CYVAVIO As Integer = 10
 
     Function ConnectTarget_Cyvavio() As Boolean
         Dim myPort As Integer = 51001
@@ -65,10 +66,14 @@ err_end:
 
                 With objNetStream_Cyvavio
                     .Write(sndData, 0, sndSize)
+                    modTimer.ClrTimWait()
 
                     Do
                         ' Application.DoEvents
                         My.Application.DoEvents()
+                        If modTimer.GetTimWait() >= RCV_TIMEOUT_SEC_CYVAVIO Then
+                            GoTo err_end
+                        End If
                         If .DataAvailable = True Then
 
                             Select Case state

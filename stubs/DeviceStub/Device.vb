@@ -3,6 +3,7 @@
 
 Public Class Device
     Public BootMode As Boolean
+    Public Delay As Integer ' milliseconds before each answer
     Private ReadOnly version As String
     Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 51001)
     Private ReadOnly images As New Dictionary(Of Byte, List(Of String))
@@ -31,7 +32,7 @@ Public Class Device
                     Loop
                 End Using
             Loop
-        Catch ex As Exception When TypeOf ex Is SocketException OrElse TypeOf ex Is ObjectDisposedException
+        Catch ex As Exception When TypeOf ex Is SocketException OrElse TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is IOException
         End Try
     End Sub
 
@@ -41,6 +42,7 @@ Public Class Device
         If head Is Nothing Then Return False
         Dim body = ReadBytes(stream, head(5) * 256 + head(6) + 2)
         If body Is Nothing Then Return False
+        Threading.Thread.Sleep(Delay)
         Dim data = body.Take(body.Length - 2).ToArray()
         Dim reply As Byte() = Nothing
         Select Case head(4)

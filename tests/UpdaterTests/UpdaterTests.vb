@@ -85,13 +85,16 @@ Public Class UpdaterTests
         Assert.Equal("1.07", modDefine.PackageVersion)
     End Sub
 
-    ' device: "none" listens on no port; texts: how many messages, the first one a socket error where there are two
+    ' device: "none" listens on no port, "slow" answers after the program has stopped waiting; texts: how many
+    ' messages, the first one a socket error where there are two
     <Theory>
     <InlineData("", "app", 1, "Please confirm RMU-01 which you input.")>
     <InlineData(IP, "none", 2, "Please identify connection between RMU-01 and PC.")>
+    <InlineData(IP, "slow", 1, "Please identify connection between RMU-01 and PC.")>
     <InlineData(IP, "boot", 1, "RMU-01 may work in Boot Mode.")>
     Public Sub AplVersionFailsWithItsMessage(ByVal ip As String, ByVal mode As String, ByVal count As Integer, ByVal message As String)
         If mode <> "none" Then StartDevice(mode = "boot")
+        If mode = "slow" Then device.Delay = 15000
         Dim texts = Run(ip, Sub(f) f.AplVersionToolStripMenuItem.PerformClick())
         Assert.Equal(count, texts.Count)
         Assert.StartsWith(message, texts.Last())
