@@ -24,6 +24,7 @@ Module modEthernet_Cyvavio
                 .Connect(myIP, myPort)
             Catch ex As Exception
                 MsgBox(ex.Message)
+                .Close()
                 GoTo err_end
             End Try
         End With
@@ -78,9 +79,11 @@ err_end:
 
                             Select Case state
                                 Case 0
-                                    rcvSize = .Read(pRcvData, 0, GET_RCV_SIZE_CYVAVIO)
-                                    If rcvSize = GET_RCV_SIZE_CYVAVIO Then
+                                    rcvSize = .Read(pRcvData, accRcvSize, GET_RCV_SIZE_CYVAVIO - accRcvSize)
+                                    accRcvSize = accRcvSize + rcvSize
+                                    If accRcvSize = GET_RCV_SIZE_CYVAVIO Then
                                         size = (pRcvData(5) * 256) + pRcvData(6) + 2
+                                        accRcvSize = 0
                                         state = 1
                                     End If
                                 Case 1
@@ -123,6 +126,7 @@ err_end:
                 .Send(sndData, sndSize, S.e)
             Catch ex As Exception
                 MsgBox(ex.Message)
+                .Close()
                 UdpSendPacketUnicast_Cyvavio = False
             End Try
         End With
@@ -136,6 +140,7 @@ err_end:
                     .BeginReceive(AddressOf receivecallback, S)
                 Catch ex As Exception
                     MsgBox(ex.Message)
+                    .Close()
                     UdpSendPacketUnicast_Cyvavio = False
                 End Try
             End With
@@ -157,6 +162,7 @@ err_end:
                 .Send(sndData, sndSize, S.e)
             Catch ex As Exception
                 MsgBox(ex.Message)
+                .Close()
                 UdpSendPacketBroadcast_Cyvavio = False
             End Try
         End With
@@ -169,6 +175,7 @@ err_end:
                     .BeginReceive(AddressOf receivecallback, S)
                 Catch ex As Exception
                     MsgBox(ex.Message)
+                    .Close()
                     UdpSendPacketBroadcast_Cyvavio = False
                 End Try
             End With
@@ -179,6 +186,7 @@ err_end:
         Dim u As UdpClient = CType(AR.AsyncState, UDPState).u
         Dim e As IPEndPoint = CType(AR.AsyncState, UDPState).e
         Dim returnData As Byte() = u.EndReceive(AR, e)
+        u.Close()
         Dim receivedIonsIpAddress As IPAddress = e.Address
         Dim i As Integer
 
