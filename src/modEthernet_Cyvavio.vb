@@ -187,10 +187,9 @@ err_end:
         Dim e As IPEndPoint = CType(AR.AsyncState, UDPState).e
         Dim returnData As Byte() = u.EndReceive(AR, e)
         u.Close()
-        Dim receivedIonsIpAddress As IPAddress = e.Address
         Dim i As Integer
 
-        modUdpCommand_Cyvavio.UdpRcvSize = (256 * returnData(5)) + returnData(6) + 2 + 7
+        modUdpCommand_Cyvavio.UdpRcvSize = (256 * returnData(5)) + returnData(6) + 2 + GET_RCV_SIZE_CYVAVIO
         For i = 0 To UBound(returnData)
             modUdpCommand_Cyvavio.UdpRcvData(i) = returnData(i)
         Next i
