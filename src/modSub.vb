@@ -40,12 +40,7 @@ err_end:
 
     Function CheckPackage(ByVal strFilePath As String, ByRef ptFileName As T_FILE_PATH) As Boolean
         Dim files As String
-        Dim mainCpuFound As Boolean = False
-        Dim rmCpuFound As Boolean = False
-        Dim oldVersionFound As Boolean = False
         Dim fileNum As Integer = 0
-        Dim i As Integer = 0
-        Dim fileCheck As String = ""
 
         On Error GoTo err_end
 
@@ -78,9 +73,7 @@ err_end:
     End Function
 
     Function GetReadFilePath() As T_FILE_PATH
-        Dim tBuf As T_FILE_PATH
-        tBuf = tReadFilePath
-        Return tBuf
+        Return tReadFilePath
     End Function
 
     Sub SetReadFilePath(ByVal tFilePath As T_FILE_PATH)
@@ -144,7 +137,6 @@ err_end:
     End Sub
 
     Function VbMemCmp(ByVal data1() As Byte, ByVal data2() As Byte, ByVal len As Integer) As Boolean
-        Dim ret As Boolean = False
         Dim i As Integer
 
         On Error GoTo err_end
@@ -155,8 +147,7 @@ err_end:
             End If
         Next i
 
-        ret = True
-        Return ret
+        Return True
 
 err_end:
         Return False

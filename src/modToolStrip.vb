@@ -16,10 +16,8 @@ Module modToolStrip
     Sub Tl_Apl_Version_Job()
         Dim cmdRet As modDefine.E_CMD_RET
         Dim i, intMsg As Integer
-        Dim macAddress(3) As Byte
 
         Dim pDataDetail(16) As Byte
-        Dim pData(8) As Byte
 
         cmdRet = modDefine.E_CMD_RET.E_NG
 
